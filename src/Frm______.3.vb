@@ -10,38 +10,16 @@ Partial Public Class mFrm買掛売掛明細
 	
 	
 	
-	Public gblnKubn20_Out As Boolean
-	
-	Public gPara基本() As 基本項目
-	Public gPara明細() As 明細項目
-	Public gParaヒント() As ヒント項目
-	Public gblnDkubn0_Get As Boolean
-	
-	
-	Const C_基本 As Integer = 25
-	Const C_明細 As Integer = 34
-	Const C_ヒント As Integer = 10
 	
 	
 	
 	
-	Private mstr基本() As String
-	Private mstr明細() As String
-	Private mstr取得() As String
-	Private mintGroup() As Integer
-	Private mintGROUP_Max As Integer
 	
-	Public gintIni会社 As Integer
 	
-	Private mstrSQL As String
-	Private mstrSQL_Head As String
-	Private mstrSQL_Item As String
-	Private mstrSQL_From As String
-	Private mstrSQL_Where As String
-	Private mstrSQL_Group As String
 	
-	Public gintITAK_Off As Integer
-	Public gintUriITAK_ON As Integer
+	
+	
+	
 	
 	
 	Private Sub sub対象額伝票合計を取得(ByVal int取得 As Integer)
