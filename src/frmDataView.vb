@@ -312,7 +312,7 @@ Partial Public Class mFrm買掛売掛明細
                         mstrSQL_Item = mstrSQL_Item & " , +SUM(DECODE (A.DKUBN ,0,Coalesce(A.DATA10 ,0 ),0)) AS " & strAs書
                     Case 5
                         '客数･･･配列５
-                        mstrSQL_Item = mstrSQL_Item & " , +SUM(DECODE (A.DKUBN ,0,Coalesce(A.DATA10 ,0 ),0)) AS " & strAs書
+                        mstrSQL_Item = mstrSQL_Item & " , +SUM(DECODE (A.DKUBN ,0,Coalesce(A.DATA11 ,0 ),0)) AS " & strAs書
                     Case 6
                         '客単価･･･配列６
                         mstrSQL_Item = mstrSQL_Item & " , +SUM(DECODE (A.DKUBN ,3,Coalesce(A.DATA1 ,0 ),0)) AS " & strAs書

@@ -228,7 +228,7 @@ Partial Public Class mFrm買掛売掛明細
             FncSIIRE_SIME_Date_Get = -1
         End If
 
-        mdrdMate.Close()
+        mdrdMate?.Close()
 
     End Function
 
@@ -333,7 +333,7 @@ Partial Public Class mFrm買掛売掛明細
             FncSIIRE_SDateEDate_Get = False
         End If
 
-        mdrdMate.Close()
+        mdrdMate?.Close()
 
 
     End Function
