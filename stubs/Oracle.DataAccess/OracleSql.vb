@@ -7,83 +7,54 @@ Imports System.Text.RegularExpressions
 Friend Module OracleSql
 
     Public Function ToPostgres(ByVal sql As String) As String
-        Dim blanked As New StringBuilder(sql.Length)
-        Dim quoted As Boolean = False
-        For Each c As Char In sql
-            If c = "'"c Then quoted = Not quoted
-            blanked.Append(If(c = ChrW(&H3000) AndAlso Not quoted, " "c, c))
-        Next
-        Return RewriteLevel(blanked.ToString())
+        Dim depth = Depths(sql)
+        Dim blanked = sql.Select(Function(c, i) If(c = ChrW(&H3000) AndAlso depth(i) >= 0, " "c, c)).ToArray()
+        Return RewriteLevel(New String(blanked))
     End Function
 
     ' Rewrites every parenthesised part first, innermost first, then the joins of this level.
     Private Function RewriteLevel(ByVal text As String) As String
+        Dim depth = Depths(text)
         Dim result As New StringBuilder(text.Length)
-        Dim quoted As Boolean = False
         Dim i As Integer = 0
         While i < text.Length
-            Dim c = text(i)
-            If c = "("c AndAlso Not quoted Then
-                Dim close = MatchingParen(text, i)
+            If text(i) = "("c AndAlso depth(i) = 1 Then
+                Dim close = i + 1
+                While text(close) <> ")"c OrElse depth(close) <> 1
+                    close += 1
+                End While
                 Dim inner = text.Substring(i + 1, close - i - 1)
                 result.Append("("c).Append(If(inner.Trim() = "+", inner, RewriteLevel(inner))).Append(")"c)
                 i = close + 1
             Else
-                If c = "'"c Then quoted = Not quoted
-                result.Append(c)
+                result.Append(text(i))
                 i += 1
             End If
         End While
         Return OuterJoins(result.ToString())
     End Function
 
-    Private Function MatchingParen(ByVal text As String, ByVal open As Integer) As Integer
-        Dim intDepth As Integer = 0
-        Dim quoted As Boolean = False
-        For i As Integer = open To text.Length - 1
-            Dim c = text(i)
-            If quoted Then
-                quoted = c <> "'"c
-            ElseIf c = "'"c Then
-                quoted = True
-            ElseIf c = "("c Then
-                intDepth += 1
-            ElseIf c = ")"c Then
-                intDepth -= 1
-                If intDepth = 0 Then Return i
-            End If
-        Next
-        Return text.Length - 1
-    End Function
-
-    ' True for each character outside quotes and outside any parenthesis.
-    Private Function TopLevel(ByVal text As String) As Boolean()
-        Dim mask(text.Length) As Boolean
+    ' For each character, how deep in parentheses it stands, a parenthesis counting as inside the
+    ' part it opens or closes; -1 for quotes and what stands between them.
+    Private Function Depths(ByVal text As String) As Integer()
+        Dim result(text.Length - 1) As Integer
         Dim intDepth As Integer = 0
         Dim quoted As Boolean = False
         For i As Integer = 0 To text.Length - 1
             Dim c = text(i)
-            If quoted Then
-                quoted = c <> "'"c
-            ElseIf c = "'"c Then
-                quoted = True
-            ElseIf c = "("c Then
-                intDepth += 1
-            ElseIf c = ")"c Then
-                intDepth -= 1
-            Else
-                mask(i) = intDepth = 0
-            End If
+            If c = "'"c Then quoted = Not quoted
+            If Not quoted AndAlso c = "("c Then intDepth += 1
+            result(i) = If(quoted OrElse c = "'"c, -1, intDepth)
+            If Not quoted AndAlso c = ")"c Then intDepth -= 1
         Next
-        mask(text.Length) = intDepth = 0 AndAlso Not quoted
-        Return mask
+        Return result
     End Function
 
     ' Matches of pattern that stand at this level, from position start on.
     Private Function TopMatches(ByVal text As String, ByVal pattern As String, ByVal start As Integer) As List(Of Match)
-        Dim mask = TopLevel(text)
+        Dim depth = Depths(text)
         Return Regex.Matches(text, pattern, RegexOptions.IgnoreCase).Cast(Of Match)().
-            Where(Function(m) m.Index >= start AndAlso mask(m.Index)).ToList()
+            Where(Function(m) m.Index >= start AndAlso depth(m.Index) = 0).ToList()
     End Function
 
     ' Splits text at the separators of this level. Splitting on AND keeps BETWEEN x AND y whole.
