@@ -5,13 +5,14 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 
+as_root() { if [ "$(id -u)" = 0 ]; then "$@"; else sudo "$@"; fi; }
 as_postgres() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else sudo -u postgres "$@"; fi; }
 
 if ! pg_lsclusters -h | grep -q '^15 '; then
-  as_postgres pg_createcluster 15 main
+  as_root pg_createcluster 15 main
 fi
 if ! pg_lsclusters -h | grep -q '^15 .* online'; then
-  if [ "$(id -u)" = 0 ]; then pg_ctlcluster 15 main start; else sudo pg_ctlcluster 15 main start; fi
+  as_root pg_ctlcluster 15 main start
 fi
 
 # The settings' Oracle-style connection string: User Id=...;Password=...;Data Source=host[:port]/name
