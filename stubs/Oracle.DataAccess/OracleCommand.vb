@@ -12,14 +12,15 @@ Public Class OracleCommand
     Public ReadOnly Property Parameters As New List(Of OracleParameter)
 
     Public Function ExecuteReader() As OracleDataReader
-        Return New OracleDataReader(Prepare(-1).ExecuteReader())
+        Return New OracleDataReader(Prepare(OracleSql.ToPostgres(CommandText), -1).ExecuteReader())
     End Function
 
     Public Function ExecuteNonQuery() As Integer
-        If ArrayBindCount = 0 Then Return Prepare(-1).ExecuteNonQuery()
+        Dim sql = OracleSql.ToPostgres(CommandText)
+        If ArrayBindCount = 0 Then Return Prepare(sql, -1).ExecuteNonQuery()
         Dim intRows As Integer = 0
         For i As Integer = 0 To ArrayBindCount - 1
-            intRows += Prepare(i).ExecuteNonQuery()
+            intRows += Prepare(sql, i).ExecuteNonQuery()
         Next
         Return intRows
     End Function
@@ -28,8 +29,8 @@ Public Class OracleCommand
     End Sub
 
     ' intRun is the array element to bind, or -1 to bind each value as it is.
-    Private Function Prepare(ByVal intRun As Integer) As NpgsqlCommand
-        Dim cmd As New NpgsqlCommand(OracleSql.ToPostgres(CommandText), Connection.Npgsql)
+    Private Function Prepare(ByVal sql As String, ByVal intRun As Integer) As NpgsqlCommand
+        Dim cmd As New NpgsqlCommand(sql, Connection.Npgsql)
         ' A transaction that has ended no longer holds a connection, and must not be handed on.
         If Transaction IsNot Nothing AndAlso Transaction.Npgsql.Connection IsNot Nothing Then
             cmd.Transaction = Transaction.Npgsql
