@@ -399,6 +399,9 @@ Partial Public Class mFrm買掛売掛明細
 					mstrSQL_Head = mstrSQL_Head & " NVL(A.GYO,  0 ) AS " & mstr基本(j)
 					mstrSQL_Group = mstrSQL_Group & " A.GYO "
 					
+				Case 13
+					mstrSQL_Head = mstrSQL_Head & " NVL(A.KYAKU,  0 ) AS " & mstr基本(j)
+					mstrSQL_Group = mstrSQL_Group & " A.KYAKU "
 				Case Else
 			End Select
 		Next 

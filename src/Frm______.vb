@@ -41,14 +41,15 @@ Partial Public Class mFrm買掛売掛明細
         Dim strField As String                                                      '合計式を得る UPER
         Dim strWork As String                                                       '合計式を得る UPER
 
-        ' Builds a DataColumn expression for each enabled detail column of totals 41 to 49. Where
+        ' Builds a DataColumn expression for each enabled Decimal detail column (1 to C_明細 less the
+        ' String details 16 and 17) of totals 41 to 49. Where
         ' another 取得 index has intTotalNN 1, its same detail column is added; any other non-zero
         ' value subtracts it; 0 leaves it out. Example: intTotal41 of 1 on index 2 and 2 on index
         ' 5 turns expression E into E+<取得2><明細p>-<取得5><明細p>.
         For intCt = 41 To 49
             If gPara取得(intCt).blnGetFlag Then
-                For intP = 1 To 15
-                    If gPara明細(intP).blnGetFlag Then
+                For intP = 1 To C_明細
+                    If gPara明細(intP).blnGetFlag And (intP < 16 Or intP > 17) Then
                         Dim strColName As String
                         strColName = mstr取得(intCt) & mstr明細(intP)
                         ' Terms are appended to the expression already on the column, so running

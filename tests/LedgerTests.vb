@@ -86,6 +86,10 @@ Public Class LedgerTests
         Assert.Equal(4000D, Value(table, "UR_ZAN_A_KURI", 1L, 10L))
         Assert.Equal({70D, 100D, 7D, 800D}, {"_KURI", "_TAX", "_SONOTA", "_HARAI"}.Select(Function(c) Value(table, "UR_URTZT_A" & c, 1L, 10L)))
         Assert.Equal({9000D, 9D}, {"_KURI", "_SIIRE"}.Select(Function(c) Value(table, "UR_URTZT_B" & c, 1L, 10L)))
+
+        Dim frm = UrForm(55)
+        frm.gPara基本(13).intGroup = 2
+        Assert.Equal({"1,10,10,4000"}, Show(frm).Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r("GTENPO"), r("GKAYKU"), r("GUKOCD"), CInt(r("UR_ZAN_A_KURI")))))
     End Sub
 
     <Fact>

@@ -5,9 +5,9 @@ Public Class OutputTests
     ' purchases in April, two of them on one supplier and store.
     Private Shared ReadOnly Purchases As String() = {
         "INSERT INTO TENPO VALUES (1,1),(1,2)", "INSERT INTO SIIRE VALUES (1,100,900),(1,200,900)",
-        "INSERT INTO SITZT (KAISYA,TENPO,DDATE,SIIRE,KUBN,TKKEIN) VALUES
-         (1,1,20240320,100,1,1000), (1,1,20240405,100,1,2500), (1,1,20240406,200,1,1500),
-         (1,1,20240407,200,1,2500), (1,2,20240405,100,1,3000)"}
+        "INSERT INTO SITZT (KAISYA,TENPO,DDATE,SIIRE,KUBN,TKKEIN,TKKEI) VALUES
+         (1,1,20240320,100,1,1000,900), (1,1,20240405,100,1,2500,2300), (1,1,20240406,200,1,1500,1400),
+         (1,1,20240407,200,1,2500,2400), (1,2,20240405,100,1,3000,2800)"}
 
     <Fact>
     Sub Totals_add_and_subtract_other_columns()
@@ -15,10 +15,12 @@ Public Class OutputTests
         Dim frm = NewForm(2, 3, 41)
         frm.gPara取得(3).intTotal41 = 1
         frm.gPara取得(2).intTotal41 = 2
+        frm.gPara明細(28).blnGetFlag = True
         Dim table = Show(frm)
 
         Assert.Equal(1500D, Value(table, "TOT1_SIIRE", 1L, 100L))
         Assert.Equal(4000D, Value(table, "TOT1_SIIRE", 1L, 200L))
+        Assert.Equal(3800D, Value(table, "TOT1_TKKEI", 1L, 200L))
     End Sub
 
     <Fact>
