@@ -483,7 +483,9 @@ Partial Public Class mFrm買掛売掛明細
 	Private Sub sub売掛明細_From()
 
 		' Appends Z, the customers of this company with KAKFLG 0, narrowed by the customer and
-		' customer class ranges.
+		' customer class ranges. Only item 4's WHERE flag ties the slips to Z, so without it Z is
+		' left out, as it would cross join every slip.
+		If gPara基本(4).blnWhereFlag = False Then Exit Sub
 		mstrSQL_From = mstrSQL_From & " ,( SELECT  "
 		mstrSQL_From = mstrSQL_From & "  NVL(X.CD,0 ) AS ZKYAKU "
 		mstrSQL_From = mstrSQL_From & "  FROM KMF X "
@@ -491,7 +493,7 @@ Partial Public Class mFrm買掛売掛明細
 		mstrSQL_From = mstrSQL_From & "   AND X.KAKFLG = 0 "
 		
 		With gPara基本(4)
-			' This customer range applies whatever blnWhereFlag holds, and it compares the parent
+			' This customer range compares the parent
 			' code. A single code 100 therefore also picks up every customer whose UOYACD is 100.
 			' The no-limit bound here is 999999, one digit more than the store and customer class
 			' bounds.

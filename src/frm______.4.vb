@@ -111,6 +111,7 @@ Partial Public Class mFrm買掛売掛明細
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXSKKIN ,0 ),0)) "      '返品時の税額
 
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIN  ,0 ),0)) "
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXSKKIN ,0 ),0)) "
 
                             ' Only this balance adds KUBN 20 tax; case 4 leaves it out. So the
                             ' balance differs from purchases + returns + tax - payments by the
@@ -140,6 +141,7 @@ Partial Public Class mFrm買掛売掛明細
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXKKIN ,0 ),0)) "      '返品時の税額
 
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIN  ,0 ),0)) "
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXKKIN ,0 ),0)) "
 
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,20,NVL(A.TAXKKIN ,0 ),0)) " '税計上時の　調整として値引き返品残高が入る：転記
 

@@ -416,7 +416,7 @@ Partial Public Class mFrm買掛売掛明細
         mstr明細(17) = "_BIKOU1"
         mstr明細(18) = "_UKINS"
         mstr明細(19) = "_SIIRECD"
-        mstr明細(20) = "_TAX"
+        mstr明細(20) = "_KARINYUKIN"
         mstr明細(21) = "_TAXKUBN"
         mstr明細(22) = "_UKIN"
         mstr明細(23) = "_HENPIN_ZEINUKI"
@@ -668,6 +668,8 @@ Partial Public Class mFrm買掛売掛明細
                 strSORT = strSORT & "," & mstr基本(intG)
             End If
         Next
+        ' With no group keys the last sort name still ends in its separator.
+        strSORT = strSORT.TrimEnd(" "c, ","c)
         mdtb明細.PrimaryKey = colKey
     End Sub
 

@@ -562,8 +562,9 @@ Partial Public Class mFrm買掛売掛明細
 
         Catch ex As Exception
 
-            ' On failure the SQL is logged, loading stops via gblnCancel, and -1 is returned. The
-            ' reader is closed only on the success path.
+            ' On failure the reader is closed, the SQL is logged, loading stops via gblnCancel, and
+            ' -1 is returned.
+            mdrdMate?.Close()
             Call gobjCommDB.psbログ出力ERR("," & gstrPGMID, mstrSQL, Nothing)
             gblnCancel = True
             gintRowCo = 0

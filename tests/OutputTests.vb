@@ -37,6 +37,14 @@ Public Class OutputTests
         Assert.Equal(0, frm.gudtOutTable_1.Rows.Count)
         Assert.Equal({"1,200,4000", "2,100,3000", "1,100,2500"},
                      table.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r("GTENPO"), r("GSIIRE"), CInt(r("K_MEISAI_SIIRE")))))
+
+        ' With no group keys the sort string ends at the last sort name.
+        frm = NewForm(3)
+        frm.gPara基本(2).intGroup = 99
+        frm.gPara基本(3).intGroup = 99
+        frm.gParaソート(1).blnSort_Flag = True
+        frm.gParaソート(1).strSort_Name = "K_MEISAI_SIIRE"
+        Assert.Equal(0, Show(frm).Rows.Count)
     End Sub
 
 End Class

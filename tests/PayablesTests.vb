@@ -11,6 +11,7 @@ Public Class PayablesTests
          (1,1,20240229,20240229,100,900,0,0,4000,0,0,0,0,0), (1,1,20240315,20240315,100,900,0,0,5000,0,0,0,0,0),
          (1,1,20240315,20240315,200,900,0,0,1000,0,0,0,0,0), (1,1,20240310,20240310,100,900,1,0,0,700,70,0,0,0),
          (1,1,20240320,20240320,100,900,1,0,0,1000,100,1100,110,0), (1,1,20240325,20240325,100,900,30,0,0,0,0,0,0,300),
+         (1,1,20240322,20240322,100,900,3,0,0,50,5,0,0,0),
          (1,1,20240405,20240405,100,900,1,0,0,2000,200,2200,220,0), (1,1,20240410,20240410,100,900,2,0,0,500,50,550,55,0),
          (1,1,20240412,20240412,100,900,20,0,0,0,60,0,66,0), (1,1,20240415,20240415,100,900,31,0,0,0,0,0,0,800),
          (1,1,20240501,20240501,100,900,1,0,0,9000,900,0,0,0), (1,1,20240405,20240405,200,900,1,0,0,400,40,0,0,0)",
@@ -30,7 +31,7 @@ Public Class PayablesTests
 
         Assert.Equal(5000D, Value(table, "K_KURI_KURI", 1L, 100L, 0L))
         Assert.Equal(1000D, Value(table, "K_KURI_KURI", 1L, 200L, 0L))
-        Assert.Equal({800D, 1000D, 100D, 300D}, {"_KURI", "_SIIRE", "_TAX", "_HARAI"}.Select(Function(c) Value(table, "K_ZZAN" & c, 1L, 100L, 0L)))
+        Assert.Equal({855D, 1000D, 105D, 300D}, {"_KURI", "_SIIRE", "_TAX", "_HARAI"}.Select(Function(c) Value(table, "K_ZZAN" & c, 1L, 100L, 0L)))
         Assert.Equal({2000D, 500D, 310D, 800D}, {"_SIIRE", "_HENPIN", "_TAX", "_HARAI"}.Select(Function(c) Value(table, "K_MEISAI" & c, 1L, 100L, 0L)))
         Assert.Equal(400D, Value(table, "K_MEISAI_SIIRE", 1L, 200L, 0L))
         Assert.Equal(1200D, Value(table, "K_SITZM_SIIRE", 1L, 100L, 1L))
@@ -49,7 +50,7 @@ Public Class PayablesTests
 
         Assert.Equal(1, table.Rows.Count)
         Assert.Equal(6000D, Value(table, "K_KURI_KURI", 1L, 900L))
-        Assert.Equal(800D, Value(table, "K_ZZAN_KURI", 1L, 900L))
+        Assert.Equal(855D, Value(table, "K_ZZAN_KURI", 1L, 900L))
         Assert.Equal(2400D, Value(table, "K_MEISAI_SIIRE", 1L, 900L))
     End Sub
 

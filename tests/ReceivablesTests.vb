@@ -36,6 +36,11 @@ Public Class ReceivablesTests
         Assert.Equal({800D, 50D, 0D}, {"_HENPIN", "_NYUKIN", "_TAX"}.Select(Function(c) Value(table, "U_MEISAI" & c, 1L, 10L)))
         Assert.Equal(700D, Value(table, "U_URTZM_HENPIN", 1L, 10L))
         Assert.Equal(450D, Value(table, "U_ZURTZM_HENPIN", 1L, 10L))
+
+        ' Without the customer flag the slips of every customer count, each once.
+        Dim byStore = NewForm(13)
+        byStore.gPara基本(3).intGroup = 99
+        Assert.Equal(7800D, Value(Show(byStore), "U_MEISAI_HENPIN", 1L))
     End Sub
 
     <Fact>
@@ -43,7 +48,9 @@ Public Class ReceivablesTests
         Reset(Slips)
         Dim frm = Form(13)
         frm.gblnDkubn0_Get = True
-        Assert.Equal(600D, Value(Show(frm), "U_MEISAI_TAX", 1L, 10L))
+        frm.gPara明細(20).blnGetFlag = True
+        Dim table = Show(frm)
+        Assert.Equal({600D, 600D}, {"_TAX", "_KARINYUKIN"}.Select(Function(c) Value(table, "U_MEISAI" & c, 1L, 10L)))
     End Sub
 
     <Fact>
