@@ -8,20 +8,6 @@ Imports clsCommDB
 Partial Public Class mFrm買掛売掛明細
 	Inherits System.Windows.Forms.Form
 	
-	
-	
-	
-	
-	
-	
-	
-	
-	
-	
-	
-	
-	
-	
 	Private Sub sub対象額伝票合計を取得(ByVal int取得 As Integer)
 		mstrSQL = ""
 		
