@@ -577,7 +577,7 @@ Partial Public Class mFrm買掛売掛明細
 
     Public Sub subソート_new()
         Dim intI As Integer
-        For intI = 1 To 5
+        For intI = 1 To C_ソート
             gParaソート(intI).blnSort_Flag = False
             gParaソート(intI).strSort_Name = ""
             gParaソート(intI).intSort_Type = 0
@@ -646,7 +646,7 @@ Partial Public Class mFrm買掛売掛明細
         ' Flagged sort names come first and the group keys are always appended after them. For
         ' example, sort 1 = GDATE with type 1, and groups 2 and 6, gives "GDATE DESC  ,
         ' GTENPO,GDENP".
-        For intI = 1 To 5
+        For intI = 1 To C_ソート
             If gParaソート(intI).blnSort_Flag Then
                 strSORT = strSORT & gParaソート(intI).strSort_Name
                 If gParaソート(intI).intSort_Type = 1 Then

@@ -276,7 +276,7 @@ Partial Public Class mFrm買掛売掛明細
                     mstrSQL_Group = mstrSQL_Group & " A.GYO   "
                 Case 11
 
-                Case 12
+                Case C_顧客
                     mstrSQL_Head = mstrSQL_Head & " NVL(A.CYOUAI,  0 ) AS " & mstr基本(lngItemPos)
                     mstrSQL_Group = mstrSQL_Group & " A.CYOUAI"
                 Case Else
@@ -297,7 +297,7 @@ Partial Public Class mFrm買掛売掛明細
 
                     Select Case lngI
                         Case 11
-                        Case 12
+                        Case C_顧客
                         Case 1
                         Case 2 '店舗コード
                             ' Equal From and To give an equality test. A range from 0 up to 99999

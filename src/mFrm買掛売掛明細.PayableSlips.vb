@@ -263,7 +263,7 @@ Loop_End:
                             '	項目１２
 
 
-                        Case 12
+                        Case C_顧客
 
                             If .lngFrom = .lngTo Then
                                 mstrSQL_Where = mstrSQL_Where & "  AND A.CYOUAI = " & .lngFrom

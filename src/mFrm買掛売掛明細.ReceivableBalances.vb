@@ -564,7 +564,7 @@ Partial Public Class mFrm買掛売掛明細
             End If
         End With
         '基本(4)は内部コードに変更になっている
-        With gPara基本(04)
+        With gPara基本(4)
             If .lngFrom = .lngTo Then
                 mstrSQL_From = mstrSQL_From & "  AND DECODE(NVL(X.WUOYACD,0),0,NVL(X.WCD,0),NVL(X.WUOYACD,0)) = " & .lngFrom
 

@@ -24,11 +24,11 @@ Partial Public Class mFrm買掛売掛明細
     Public gblnGetNm As Boolean = False                 '担当者ID　ON:01 OFF:10
 
     '//ADD 2009/08/21 IS31-24030
-    Public gPara基本(25) As 基本項目
-    Public gPara取得(70) As 取得項目
-    Public gPara明細(34) As 明細項目
-    Public gParaソート(5) As ソート項目
-    Public gParaヒント(10) As ヒント項目
+    Public gPara基本(C_基本) As 基本項目
+    Public gPara取得(C_取得) As 取得項目
+    Public gPara明細(C_明細) As 明細項目
+    Public gParaソート(C_ソート) As ソート項目
+    Public gParaヒント(C_ヒント) As ヒント項目
     '//ADD END 2009/08/21 IS31-24030
 
     Public gblnDkubn0_Get As Boolean            '返品取得 True:Get False:NonGet
@@ -69,7 +69,7 @@ Partial Public Class mFrm買掛売掛明細
 
     ''' <summary>
     ''' These are upper bounds, so arrays declared with them hold one more element. C_基本 = 25 gives
-    ''' 26 entries, the same size as gPara基本(25).
+    ''' gPara基本 26 entries.
     ''' </summary>
     Private Const C_基本 As Integer = 25
 
