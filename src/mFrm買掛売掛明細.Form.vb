@@ -16,8 +16,6 @@ Partial Public Class mFrm買掛売掛明細
     Public Function FncKAURKAN_配列_Delete() As Boolean
         ' Deletes every KAURKAN row matching each key triple; no other column narrows the delete.
         ' True means success, False means failure.
-        Dim MethodName As String = "FncKAURKAN_配列_Delete"
-
         Dim blnRetValue As Boolean = True
         Dim STRSQL As String
 
@@ -26,8 +24,6 @@ Partial Public Class mFrm買掛売掛明細
         Dim OraParam3 As OracleParameter
 
         Dim OraCommand As New OracleCommand
-        STRSQL = ""
-
         STRSQL = ""
         STRSQL = STRSQL & " DELETE FROM  KAURKAN "
         STRSQL = STRSQL & "  WHERE  KAISYA = :KAISYA "
@@ -70,8 +66,6 @@ Partial Public Class mFrm買掛売掛明細
 
         ' Writes one KAURKAN row per array index from the eight key arrays. True means success,
         ' False means failure.
-        Dim MethodName As String = "FncKAURKAN_配列_Insert"
-
         Dim blnRetValue As Boolean = True
         Dim STRSQL As String
 
@@ -84,8 +78,6 @@ Partial Public Class mFrm買掛売掛明細
         Dim OraParam7 As OracleParameter
         Dim OraParam8 As OracleParameter
         Dim OraCommand As New OracleCommand
-        STRSQL = ""
-
         STRSQL = ""
         ' The column list, the VALUES placeholders and the Add order below must all stay in the
         ' same order, because binding is by position.

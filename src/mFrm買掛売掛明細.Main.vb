@@ -331,7 +331,6 @@ Partial Public Class mFrm買掛売掛明細
 
     Private Sub subMain_Syori()
         Dim i As Integer
-        Dim lngDataSet As Integer
 
         Call subGROUP_Get()
         Call subDataTable_Name()
@@ -430,7 +429,7 @@ Partial Public Class mFrm買掛売掛明細
                     End Select
 
                     'データの取得
-                    lngDataSet = fncDATA_Get()
+                    Call fncDATA_Get()
                 End If
 
                 ' A failed query also sets gblnCancel inside fncDATA_Get, so the first error ends
@@ -607,7 +606,6 @@ Partial Public Class mFrm買掛売掛明細
     End Function
 
     Public Function FncSQL_Write_Exec() As Boolean
-        Dim intRec As Integer
         Try
             ' mtrnOracle must already be started. Nothing is committed here, so the caller decides
             ' when to commit.
@@ -619,7 +617,7 @@ Partial Public Class mFrm買掛売掛明細
                 .CommandText = mstrSQL
             End With
 
-            intRec = gcmdMate.ExecuteNonQuery
+            gcmdMate.ExecuteNonQuery()
 
             FncSQL_Write_Exec = True
 
@@ -637,7 +635,6 @@ Partial Public Class mFrm買掛売掛明細
     End Function
 
     Public Function FncSQL_write_Exec_No(ByVal mcmdMATE As OracleCommand, ByVal strSQL As String) As Boolean
-        Dim intRec As Integer
 
         Try
             'ORACLE コマンド設定
@@ -654,7 +651,7 @@ Partial Public Class mFrm買掛売掛明細
             mcmdMATE.Transaction = mtrnOracle
 
             'ORACLE コマンド実行
-            intRec = mcmdMATE.ExecuteNonQuery()
+            mcmdMATE.ExecuteNonQuery()
 
             FncSQL_write_Exec_No = True
 

@@ -273,10 +273,6 @@ Partial Public Class mFrm買掛売掛明細
 
         Next
 
-        If gPara明細(1).blnGetFlag = True Then
-            str項目名 = str前 & mstr明細(1)
-        End If
-
     End Sub
 
 	Private Sub sub売掛残高_Where()
@@ -537,7 +533,7 @@ Partial Public Class mFrm買掛売掛明細
         mstrSQL_From &= "      ,( select NVL(M.KYAKU,0) AS NKYAKU ,NVL(M.TENPO,0) AS NTENPO "
         mstrSQL_From &= "              ,NVL(MAX(M.S_DATE),0) AS NDATE "
         mstrSQL_From &= "          FROM URTZT M "
-        mstrSQL_From &= "         WHERE M.KAISYA = " & gintIni会社.ToString & " AND M.DELDATE = 0 "
+        mstrSQL_From &= "         WHERE M.KAISYA = " & gintIni会社 & " AND M.DELDATE = 0 "
         ' This uses the start date even when the date condition is not flagged. Only carry-forward
         ' rows (KUBN 0, DKUBN 100) dated strictly before the start date count. For example, with a
         ' start of 20240401, a carry-forward on 20240331 gives that ZS_DATE, but one on 20240401

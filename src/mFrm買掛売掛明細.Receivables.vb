@@ -87,9 +87,6 @@ Partial Public Class mFrm買掛売掛明細
 				End Select
 			End If
 		Next 
-		If gPara明細(1).blnGetFlag = True Then
-			strAS = strKOTAI & mstr明細(1)
-		End If
 	End Sub
 	
 	
