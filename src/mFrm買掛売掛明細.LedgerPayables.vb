@@ -266,11 +266,11 @@ Partial Public Class mFrm買掛売掛明細
     Private Sub subKA買掛_合計(ByVal int取得 As Integer)
 
         Dim intK As Integer
-        Dim strTo As String
+        Dim strBase As String
 
         ' The alias is the 取得 prefix plus the 明細 suffix, the same naming subDtb_Total uses to find
         ' the columns. Changing either side breaks the total expressions.
-        strTo = mstr取得(int取得)
+        strBase = mstr取得(int取得)
 
         Dim strCol As String
 
@@ -279,7 +279,7 @@ Partial Public Class mFrm買掛売掛明細
 
             If gPara明細(intK).blnGetFlag Then
 
-                strCol = strTo & mstr明細(intK)
+                strCol = strBase & mstr明細(intK)
 
                 Select Case intK
                   Case 1 : '              A.SIIRE
@@ -523,9 +523,9 @@ Partial Public Class mFrm買掛売掛明細
     '########################################################################################
     Private Sub subKA買掛_明細(ByVal int取得 As Integer)
         Dim intK As Integer
-        Dim strTo As String
+        Dim strBase As String
 
-        strTo = mstr取得(int取得)
+        strBase = mstr取得(int取得)
 
         Dim strCol As String
 
@@ -533,7 +533,7 @@ Partial Public Class mFrm買掛売掛明細
 
             If gPara明細(intK).blnGetFlag Then
 
-                strCol = strTo & mstr明細(intK)
+                strCol = strBase & mstr明細(intK)
 
                 Select Case intK
                   Case 1 : '              A.SIIRE

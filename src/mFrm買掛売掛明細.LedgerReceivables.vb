@@ -67,10 +67,10 @@ Partial Public Class mFrm買掛売掛明細
     '「伝票全合計」用のアイテムを取得
     '************************************************************
     Private Sub subUR合計_アイテム(ByVal int取得 As Integer)
-        Dim strAs As String
+        Dim str前 As String
         Dim i As Integer
 
-        strAs = mstr取得(int取得)
+        str前 = mstr取得(int取得)
 
         ' Indexes 1 to C_明細 are read, so gPara明細 and mstr明細 need an upper bound of at least 34;
         ' index 0 is never used.
@@ -78,7 +78,7 @@ Partial Public Class mFrm買掛売掛明細
             If gPara明細(i).blnGetFlag = True Then
                 Dim strAs書 As String
                 'それぞれ取得するアイテムの構文を追加する
-                strAs書 = strAs & mstr明細(i)
+                strAs書 = str前 & mstr明細(i)
                 Select Case i
                     Case 1
                         '総額･･･配列１
@@ -286,16 +286,16 @@ Partial Public Class mFrm買掛売掛明細
     '「伝票全合計」用のアイテムを取得
     '************************************************************
     Private Sub subUR合計_アイテム_A(ByVal int取得 As Integer)
-        Dim strAs As String
+        Dim str前 As String
         Dim i As Integer
 
-        strAs = mstr取得(int取得)
+        str前 = mstr取得(int取得)
 
         For i = 1 To C_明細
             If gPara明細(i).blnGetFlag = True Then
                 Dim strAs書 As String
                 'それぞれ取得するアイテムの構文を追加する
-                strAs書 = strAs & mstr明細(i)
+                strAs書 = str前 & mstr明細(i)
                 Select Case i
                     Case 1
                         '総額･･･配列１
@@ -430,16 +430,16 @@ Partial Public Class mFrm買掛売掛明細
     '「伝票全合計」用のアイテムを取得
     '************************************************************
     Private Sub subUR合計_アイテム_B(ByVal int取得 As Integer)
-        Dim strAs As String
+        Dim str前 As String
         Dim i As Integer
 
-        strAs = mstr取得(int取得)
+        str前 = mstr取得(int取得)
 
         For i = 1 To C_明細
             If gPara明細(i).blnGetFlag = True Then
                 Dim strAs書 As String
                 'それぞれ取得するアイテムの構文を追加する
-                strAs書 = strAs & mstr明細(i)
+                strAs書 = str前 & mstr明細(i)
                 Select Case i
                     Case 1
                         '総額･･･配列１
@@ -600,16 +600,16 @@ Partial Public Class mFrm買掛売掛明細
     '売掛統合売上 伝票明細　アイテムを取得
     '************************************************************
     Private Sub subUR売掛_明細(ByVal int取得 As Integer)
-        Dim strAs As String
+        Dim str前 As String
         Dim i As Integer
 
-        strAs = mstr取得(int取得)
+        str前 = mstr取得(int取得)
 
         For i = 1 To C_明細
             If gPara明細(i).blnGetFlag = True Then
                 Dim strAs書 As String
                 'それぞれ取得するアイテムの構文を追加する
-                strAs書 = strAs & mstr明細(i)
+                strAs書 = str前 & mstr明細(i)
                 Select Case i
                     Case 1
                         '総額･･･配列１

@@ -12,9 +12,9 @@ Partial Public Class mFrm買掛売掛明細
     '---------------------------------------------------------------------------------
     Private Sub subKA残高_アイテム(ByVal int取得 As Integer)
         Dim i As Integer
-        Dim strTemp As String
+        Dim str取得項目名 As String
 
-        strTemp = mstr取得(int取得)
+        str取得項目名 = mstr取得(int取得)
 
         ' Only items whose blnGetFlag is set add a column. Every fragment opens with " ,", so the
         ' head must already end in a column, which means at least one group key has to be set.
@@ -50,7 +50,7 @@ Partial Public Class mFrm買掛売掛明細
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,36,NVL(A.SKEI   ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,37,NVL(A.SKEI   ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,38,NVL(A.SKEI   ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         Else
                             ' Balance = amount plus tax for KUBN 1-3, tax only for 20 and 29,
                             ' amount only for 21 and 23, minus SKEI for 30-39. Example: a KUBN 1
@@ -77,7 +77,7 @@ Partial Public Class mFrm買掛売掛明細
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,36,NVL(A.SKEI   ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,37,NVL(A.SKEI   ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,38,NVL(A.SKEI   ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  -SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         End If
 
                     '----------------------------------------------------------------------------------------------------------------
@@ -85,10 +85,10 @@ Partial Public Class mFrm買掛売掛明細
 
                         If gblnBudumi Then
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TSKKEIN ,0 ),0))  "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIN  ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIN  ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         Else
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TKKEIN ,0 ),0))  "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIN  ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIN  ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         End If
 
                     Case 3
@@ -96,11 +96,11 @@ Partial Public Class mFrm買掛売掛明細
                         If gblnBudumi Then
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TSKKEIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TSKKEIN  ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIN ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         Else
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TKKEIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TKKEIN  ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIN ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIN ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         End If
 
                     '----------------------------------------------------------------------------------------------------------------
@@ -110,13 +110,13 @@ Partial Public Class mFrm買掛売掛明細
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXSKKIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,20,NVL(A.TAXSKKIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,29 ,NVL(A.TAXSKKIN ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXSKKIN ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXSKKIN ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         Else
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TAXKKIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXKKIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,20,NVL(A.TAXKKIN ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,29 ,NVL(A.TAXKKIN ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXKKIN ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXKKIN ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         End If
 
                     '----------------------------------------------------------------------------------------------------------------
@@ -132,7 +132,7 @@ Partial Public Class mFrm買掛売掛明細
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,36,NVL(A.SKEI   ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,37,NVL(A.SKEI   ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,38,NVL(A.SKEI   ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & strTemp & mstr明細(i)
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
 
                     '----------------------------------------------------------------------------------------------------------------
                     Case 7
@@ -150,11 +150,11 @@ Partial Public Class mFrm買掛売掛明細
                         If gblnBudumi Then
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.SZEI_TAISYO_SK ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.SZEI_TAISYO_SK ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_SK ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_SK ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         Else
                             mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) "
                             mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) "
-                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) AS " & strTemp & mstr明細(i)
+                            mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) AS " & str取得項目名 & mstr明細(i)
                         End If
 
                 End Select

@@ -13,7 +13,7 @@ Partial Public Class mFrm買掛売掛明細
 
         Dim i As Integer
         Dim strBase As String
-        Dim strNew As String
+        Dim strCol As String
 
 
         strBase = mstr取得(int取得)
@@ -36,7 +36,7 @@ Partial Public Class mFrm買掛売掛明細
             '----------------------------------------------------
             '   変数の設定
             '----------------------------------------------------
-            strNew = strBase & mstr明細(i)
+            strCol = strBase & mstr明細(i)
             '----------------------------------------------------
             '   項目を拾う時
             '----------------------------------------------------
@@ -53,10 +53,10 @@ Partial Public Class mFrm買掛売掛明細
                         ' the sum. Example: rows with KUBN 1 = 100, KUBN 21 = 50 and KUBN 2 = 30
                         ' give 150 here.
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TSKKEIN ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIN  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIN  ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TKKEIN ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIN  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIN  ,0 ),0)) AS " & strCol
                     End If
 
 
@@ -64,11 +64,11 @@ Partial Public Class mFrm買掛売掛明細
                     If gblnBudumi = True Then
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TSKKEIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TSKKEIN  ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TKKEIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TKKEIN  ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIN ,0 ),0)) AS " & strCol
                     End If
 
 
@@ -79,13 +79,13 @@ Partial Public Class mFrm買掛売掛明細
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,29 ,NVL(A.TAXSKKIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,1 ,NVL(A.TAXSKKIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXSKKIN ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXSKKIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXSKKIN ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,20,NVL(A.TAXKKIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,29 ,NVL(A.TAXKKIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,1 ,NVL(A.TAXKKIN ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.TAXKKIN ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXKKIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TAXKKIN ,0 ),0)) AS " & strCol
                     End If
 
                 Case 5
@@ -93,7 +93,7 @@ Partial Public Class mFrm買掛売掛明細
                     ' unlike the other columns.
                     mstrSQL_Item = mstrSQL_Item & " ,+SUM(NVL(A.NEBIKI ,0 )) "
                     mstrSQL_Item = mstrSQL_Item & "  +SUM(NVL(A.TESURYO,0 )) "
-                    mstrSQL_Item = mstrSQL_Item & "  +SUM(NVL(A.SORYO  ,0 )) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & "  +SUM(NVL(A.SORYO  ,0 )) AS " & strCol
 
                 Case 6
                     ' Sums SKEI for each KUBN from 30 through 39 and no other code.
@@ -106,88 +106,88 @@ Partial Public Class mFrm買掛売掛明細
                     mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,36,NVL(A.SKEI   ,0 ),0)) "
                     mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,37,NVL(A.SKEI   ,0 ),0)) "
                     mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,38,NVL(A.SKEI   ,0 ),0)) "
-                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,39,NVL(A.SKEI   ,0 ),0)) AS " & strCol
 
                 Case 7
                     mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TUKEIN ,0 ),0))  "
-                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TUKEIN  ,0 ),0)) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TUKEIN  ,0 ),0)) AS " & strCol
 
                     '項目１３－１４
 
                 Case 13
                     If gblnBudumi = True Then
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TKKEIN ,0 ),0)) AS " & strCol
                     End If
 
 
                 Case 14
                     If gblnBudumi = True Then
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TSKKEIN ,0 ),0)) AS " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TKKEIN ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TKKEIN ,0 ),0)) AS " & strCol
                     End If
 
                 Case 15
                     mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) "
                     mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,2 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) "
-                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.SZEI_TAISYO_K ,0 ),0)) AS " & strCol
 
                 Case 16
                     ' MAX returns one memo per group, the highest in sort order, not the first
                     ' entered. NVL gives a single space rather than null when the group has no
                     ' memo.
-                    mstrSQL_Item = mstrSQL_Item & " , MAX(NVL(A.MEMO ,' ' )) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " , MAX(NVL(A.MEMO ,' ' )) AS " & strCol
 
                 Case 19
                     ' MAX lets SIIRE appear in an aggregate query without being grouped. Oracle
                     ' accepts an alias without AS.
-                    mstrSQL_Item = mstrSQL_Item & " ,MAX(NVL(A.SIIRE ,0 )) " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,MAX(NVL(A.SIIRE ,0 )) " & strCol
 
                 Case 22
                     If gblnBudumi = True Then
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TSKKEIS ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIS  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEIS  ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TKKEIS ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIS  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEIS  ,0 ),0)) AS " & strCol
                     End If
 
                 Case 23
                     If gblnBudumi = True Then
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TSKKEIS ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TSKKEIS  ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,2 ,NVL(A.TKKEIS ,0 ),0)) "
                         mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,23 ,NVL(A.TKKEIS  ,0 ),0)) "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,3 ,NVL(A.TKKEIS ,0 ),0)) AS " & strCol
                     End If
 
                 Case 24
                     If gblnBudumi = True Then
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,11 ,NVL(A.TKKEIS ,0 ),0)) AS " & strCol
                     End If
 
 
                 Case 25
                     If gblnBudumi = True Then
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TSKKEIS ,0 ),0)) AS " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TKKEIS ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,12 ,NVL(A.TKKEIS ,0 ),0)) AS " & strCol
                     End If
 
 
                 Case 28
                     If gblnBudumi = True Then
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TSKKEI ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEI  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TSKKEI  ,0 ),0)) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,+SUM(DECODE (A.KUBN ,1 ,NVL(A.TKKEI ,0 ),0))  "
-                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEI  ,0 ),0)) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  +SUM(DECODE (A.KUBN ,21 ,NVL(A.TKKEI  ,0 ),0)) AS " & strCol
                     End If
 
 
@@ -332,7 +332,7 @@ Loop_End:
         Dim i As Integer
 
         Dim strBase As String
-        Dim strNew As String
+        Dim strCol As String
 
         strBase = mstr取得(int取得)
 
@@ -350,7 +350,7 @@ Loop_End:
             '----------------------------------------------------
             '   変数の設定
             '----------------------------------------------------
-            strNew = strBase & mstr明細(i)
+            strCol = strBase & mstr明細(i)
             '----------------------------------------------------
             '   項目を拾う時
             '----------------------------------------------------
@@ -360,9 +360,9 @@ Loop_End:
                 Case 2 '借方金額
                     If gblnBudumi = True Then
                         ' Only KUBN 1 rows show an amount; rows of KUBN 2 and 3 give 0.
-                        mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.SDKEIN ,0 ),0) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.SDKEIN ,0 ),0) AS " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.DKEIN ,0 ),0) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.DKEIN ,0 ),0) AS " & strCol
                     End If
 
                 Case 3 '項目貸方金額
@@ -370,37 +370,37 @@ Loop_End:
                         mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,2 ,NVL(A.SDKEIN ,0 ),0) "
                         ' A row has one KUBN, so at most one term is nonzero. A KUBN 3 row of 500
                         ' gives 0 + 500 = 500; a KUBN 1 row gives 0.
-                        mstrSQL_Item = mstrSQL_Item & "  + DECODE (A.KUBN ,3 ,NVL(A.SDKEIN ,0 ),0) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  + DECODE (A.KUBN ,3 ,NVL(A.SDKEIN ,0 ),0) AS " & strCol
                     Else
                         mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,2 ,NVL(A.DKEIN ,0 ),0) "
-                        mstrSQL_Item = mstrSQL_Item & "  + DECODE (A.KUBN ,3 ,NVL(A.DKEIN ,0 ),0) AS " & strNew
+                        mstrSQL_Item = mstrSQL_Item & "  + DECODE (A.KUBN ,3 ,NVL(A.DKEIN ,0 ),0) AS " & strCol
                     End If
 
                 Case 7
-                    mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.UKEIN ,0 ),0) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,DECODE (A.KUBN ,1 ,NVL(A.UKEIN ,0 ),0) AS " & strCol
 
                 Case 9
-                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.KOSU  ,0 ) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.KOSU  ,0 ) AS " & strCol
 
                 Case 10
-                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.GYO  ,0 ) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.GYO  ,0 ) AS " & strCol
 
                 Case 11
-                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.BUMON ,0 ) AS " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.BUMON ,0 ) AS " & strCol
 
                 Case 12
-                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.JAN ,0 ) " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.JAN ,0 ) " & strCol
 
 
                 Case 13
                     If gblnBudumi = True Then
-                        mstrSQL_Item = mstrSQL_Item & " ,NVL(A.SDKINN ,0 ) " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,NVL(A.SDKINN ,0 ) " & strCol
                     Else
-                        mstrSQL_Item = mstrSQL_Item & " ,NVL(A.DKINN ,0 ) " & strNew
+                        mstrSQL_Item = mstrSQL_Item & " ,NVL(A.DKINN ,0 ) " & strCol
                     End If
 
                 Case 19
-                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.SIIRE ,0 ) " & strNew
+                    mstrSQL_Item = mstrSQL_Item & " ,NVL(A.SIIRE ,0 ) " & strCol
 
 
             End Select

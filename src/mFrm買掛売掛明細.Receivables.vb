@@ -21,14 +21,14 @@ Partial Public Class mFrm買掛売掛明細
 		' followed by the item name.
 		Dim i As Integer
 		Dim strAS As String
-		Dim strKOTAI As String
+		Dim str前 As String
 		
 		' --------------------------------------------------------------------- 項目設定 start
-		strKOTAI = mstr取得(int取得)
+		str前 = mstr取得(int取得)
 		
 		For i = 1 To C_明細
 			If gPara明細(i).blnGetFlag = TRUE Then
-				strAS = strKOTAI & mstr明細(i)
+				strAS = str前 & mstr明細(i)
 				
 				Select Case i
 					' Carried forward is purchases (KUBN 1) plus sales (KUBN 2), both only on
@@ -409,15 +409,15 @@ Partial Public Class mFrm買掛売掛明細
 	' //////////////////////////////////////////////////////////////////////////////////////////
 	Private Sub sub売掛繰越_アイテム_A(ByVal int取得 As Integer)
 		Dim strAS As String
-		Dim strKOTAI As String
+		Dim str前 As String
 		
 		' --------------------------------------------------------------------- 項目設定 start
-		strKOTAI = mstr取得(int取得)
+		str前 = mstr取得(int取得)
 		
 		
 		'UPGRADE_WARNING: 配列 gPara明細() の下限が 1 から 0 に変わりました。 このコードを実行するとエラーになる可能性があります。 を click してください。
 		If gPara明細(1).blnGetFlag = TRUE Then
-			strAS = strKOTAI & mstr明細(1)
+			strAS = str前 & mstr明細(1)
 			' 売掛繰越
 			mstrSQL_Item = mstrSQL_Item & " ,+SUM(Coalesce(A.DATA1 ,0 ))　AS " & strAS
 		End If
@@ -533,14 +533,14 @@ Partial Public Class mFrm買掛売掛明細
 	Private Sub sub売掛_アイテム(ByVal int取得 As Integer)
 		Dim i As Integer
 		Dim strAS As String
-		Dim strKOTAI As String
+		Dim str前 As String
 		
 		' --------------------------------------------------------------------- 項目設定 start
-		strKOTAI = mstr取得(int取得)
+		str前 = mstr取得(int取得)
 		
 		For i = 1 To C_明細
 			If gPara明細(i).blnGetFlag = TRUE Then
-				strAS = strKOTAI & mstr明細(i)
+				strAS = str前 & mstr明細(i)
 				
 				Select Case i
 					Case 1
@@ -709,14 +709,14 @@ Partial Public Class mFrm買掛売掛明細
 		' Adds plain, unsummed line columns for the flagged items.
 		Dim i As Integer
 		Dim strAS As String
-		Dim strKOTAI As String
+		Dim str前 As String
 		
 		' --------------------------------------------------------------------- 項目設定 start
-		strKOTAI = mstr取得(int取得)
+		str前 = mstr取得(int取得)
 		
 		For i = 1 To C_明細
 			If gPara明細(i).blnGetFlag = TRUE Then
-				strAS = strKOTAI & mstr明細(i)
+				strAS = str前 & mstr明細(i)
 				
 				Select Case i
 					Case 1
