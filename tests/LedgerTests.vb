@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 4 and 5: payables and receivables inside the ledger windows of KAURKAN (store 1, terminal 1
+''' Payables and receivables inside the ledger windows of KAURKAN (store 1, terminal 1
 ''' of Setting.xml), and the flags that move those windows.
 ''' </summary>
 Public Class LedgerTests

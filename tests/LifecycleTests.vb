@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 12 to 14: the 中止 button, forced ends and failing queries, and who owns the connection,
+''' The 中止 button, forced ends and failing queries, and who owns the connection,
 ''' with the log entries of each.
 ''' </summary>
 Public Class LifecycleTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 10, KAURKAN maintenance inside the caller's transaction, and job 11, the supplier closing
+''' KAURKAN maintenance inside the caller's transaction, and the supplier closing
 ''' lookups: the public functions, called as a caller does before ShowDialog.
 ''' </summary>
 Public Class MaintenanceTests

@@ -1,4 +1,4 @@
-''' <summary>Job 9, the company options that Load reads from SNAME.</summary>
+''' <summary>The company options that Load reads from SNAME.</summary>
 Public Class OptionsTests
 
     <Fact>

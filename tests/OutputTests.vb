@@ -1,4 +1,4 @@
-''' <summary>Job 6, the total columns, and job 7, grouping, sort order and output slot.</summary>
+''' <summary>The total columns, and grouping, sort order and output slot.</summary>
 Public Class OutputTests
 
     ' Supplier 100 at stores 1 and 2, supplier 200 at store 1: a purchase before April at store 1 and

@@ -1,4 +1,4 @@
-''' <summary>Job 1, payables (買掛) by supplier, and the rules its queries rest on.</summary>
+''' <summary>Payables (買掛) by supplier, and the rules its queries rest on.</summary>
 Public Class PayablesTests
 
     ' Store 1, suppliers 100 and 200 under 帳合 900: closings (KUBN 0) on 20240229 and 20240315, a

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 2, receivables (売掛) by customer and store; job 3, tax and target balances; job 8, the
+''' Receivables (売掛) by customer and store; tax and target balances; the
 ''' customer range given by customer code.
 ''' </summary>
 Public Class ReceivablesTests
