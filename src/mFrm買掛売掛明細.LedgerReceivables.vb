@@ -1,28 +1,6 @@
 Partial Public Class mFrm買掛売掛明細
     Inherits Form
 
-#Region " 共有変数 "
-
-#End Region
-
-#Region " ﾊﾟﾗﾒｰﾀｰ配列 "
-
-    '基本項目の配列数
-
-#End Region
-
-#Region " 商品 KAISYA - TENPO - TNMTNOを取得 "
-
-#End Region
-
-#Region " 会社 - 店舗 - 端末 のを取得 "
-
-#End Region
-
-    '***************************************************
-    'データを格納する配列
-    '***************************************************
-
     Private Sub subUR合計KAURKAN_ADD()
 
         ' Z is added with a leading comma and its conditions start with AND, so mstrSQL_From must
